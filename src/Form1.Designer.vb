@@ -195,14 +195,14 @@ Partial Class Form1
     Friend PictureBox1 As PictureBox
     Friend dataGridView1 As DataGridView
     Private ToolTip1 As ToolTip
-    Private Button3 As Button
-    Private Button2 As Button
+    Private WithEvents Button3 As Button
+    Private WithEvents Button2 As Button
     Private openFileDialog1 As OpenFileDialog
     Friend TextBox1 As TextBox
     Private TextBox2 As TextBox
     Private Label1 As Label
     Private Label2 As Label
-    Private Button1 As Button
+    Private WithEvents Button1 As Button
     Private Button6 As Button
     Friend GroupBox1 As GroupBox
 End Class

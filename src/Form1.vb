@@ -24,4 +24,12 @@ Public Class Form1
 
 #End Region
 
+    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
+        VerificaAggiornamenti()
+    End Sub
+
+    Private Sub Esci_Click(sender As Object, e As EventArgs) Handles Button3.Click, Button2.Click
+        Close()
+    End Sub
+
 End Class

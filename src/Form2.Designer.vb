@@ -122,7 +122,7 @@ Partial Class Form2
 
     Friend DataGridView1 As DataGridView
     Private Button1 As Button
-    Private Button2 As Button
+    Private WithEvents Button2 As Button
     Friend Label1 As Label
     Private Button3 As Button
     Private ToolTip1 As ToolTip

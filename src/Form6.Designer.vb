@@ -24,6 +24,11 @@ Partial Class Form6
     Private Sub InitializeComponent()
         components = New ComponentModel.Container()
         DataGridView1 = New DataGridView()
+        Column1 = New DataGridViewTextBoxColumn()
+        Column2 = New DataGridViewTextBoxColumn()
+        Column3 = New DataGridViewTextBoxColumn()
+        Column4 = New DataGridViewTextBoxColumn()
+        Column5 = New DataGridViewTextBoxColumn()
         Button1 = New Button()
         FolderBrowserDialog1 = New FolderBrowserDialog()
         Label1 = New Label()
@@ -39,11 +44,37 @@ Partial Class Form6
         DataGridView1.BackgroundColor = SystemColors.Control
         DataGridView1.BorderStyle = BorderStyle.None
         DataGridView1.ColumnHeadersHeightSizeMode = DataGridViewColumnHeadersHeightSizeMode.AutoSize
+        DataGridView1.Columns.AddRange(New DataGridViewColumn() {Column1, Column2, Column3, Column4, Column5})
         DataGridView1.Location = New Point(8, 40)
         DataGridView1.Name = "DataGridView1"
         DataGridView1.Size = New Size(759, 449)
         DataGridView1.TabIndex = 0
         ToolTip1.SetToolTip(DataGridView1, "Visualizza il Codice Catastale di tutti i protocolli presenti in DOCFA")
+        ' 
+        ' Column1
+        ' 
+        Column1.HeaderText = "Codice"
+        Column1.Name = "Column1"
+        ' 
+        ' Column2
+        ' 
+        Column2.HeaderText = "Comune"
+        Column2.Name = "Column2"
+        ' 
+        ' Column3
+        ' 
+        Column3.HeaderText = "Codice Catastale"
+        Column3.Name = "Column3"
+        ' 
+        ' Column4
+        ' 
+        Column4.HeaderText = "Data"
+        Column4.Name = "Column4"
+        ' 
+        ' Column5
+        ' 
+        Column5.HeaderText = "Descrizione"
+        Column5.Name = "Column5"
         ' 
         ' Button1
         ' 
@@ -99,9 +130,14 @@ Partial Class Form6
     End Sub
 
     Friend DataGridView1 As DataGridView
-    Private Button1 As Button
+    Private WithEvents Button1 As Button
     Friend FolderBrowserDialog1 As FolderBrowserDialog
     Friend Label1 As Label
     Private ToolTip1 As ToolTip
-    Private Button2 As Button
+    Private WithEvents Button2 As Button
+    Friend Column1 As DataGridViewTextBoxColumn
+    Friend Column2 As DataGridViewTextBoxColumn
+    Friend Column3 As DataGridViewTextBoxColumn
+    Friend Column4 As DataGridViewTextBoxColumn
+    Friend Column5 As DataGridViewTextBoxColumn
 End Class

@@ -25,7 +25,7 @@ Module Module2
             End If
         End If
 
-        Form6.DataGridView1.RowCount = 1
+        Form6.DataGridView1.RowCount = 0
 
         Dim Comuni
         Comuni = Strings.Split(DatiCuste, "@")
@@ -77,7 +77,7 @@ Module Module2
             CartellaDocfa = CartellaTXT
         End If
 
-        If Dir(CartellaDocfa & "\ncusto.dat") = "" Then
+        If Dir(CartellaDocfa & "\NCUSTO.DAT") = "" Then
             Form6.FolderBrowserDialog1.Description = "Seleziona la cartella di Installazione di DOCFA"
             Form6.FolderBrowserDialog1.ShowDialog()
             CartellaDocfa = Form6.FolderBrowserDialog1.SelectedPath
