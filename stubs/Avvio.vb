@@ -4,7 +4,10 @@
 ' OK_SalvaIstantanea.EXE, NOTEPAD.EXE, regsvr32, xdg-open) it only records that it was started.
 Module Avvio
     Sub Main(Argomenti As String())
+        ' Mono puts the working folder before a path that starts with "\" (the root, on Windows).
         Dim Io As String = Reflection.Assembly.GetEntryAssembly().Location
+        If Io.Contains("/\") Then Io = Io.Substring(Io.IndexOf("/\") + 1)
+        Io = Io.Replace("\"c, "/"c)
         Select Case UCase(Path.GetFileNameWithoutExtension(Io))
             Case "STUBS"
                 ServerDownload.Servi(Argomenti(0), Argomenti(1))

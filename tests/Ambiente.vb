@@ -39,6 +39,17 @@ Module Ambiente
         Return Visti
     End Function
 
+    Public Sub Clicca(F As Form, Testo As String)
+        Bottone(F, Testo).PerformClick()
+    End Sub
+
+    Public Sub Attendi(Condizione As Func(Of Boolean))
+        Dim Fine As Date = Now.AddSeconds(20)
+        Do Until Condizione() OrElse Now > Fine
+            Threading.Thread.Sleep(100)
+        Loop
+    End Sub
+
     Private Function Bottone(C As Control, Testo As String) As Button
         For Each Figlio As Control In C.Controls
             If TypeOf Figlio Is Button AndAlso Figlio.Text.Replace("&", "") = Testo Then Return Figlio
