@@ -31,7 +31,8 @@ Module OK_Geo
     End Sub
 
     ''' <summary>
-    ''' Sets the suite's folders and makes those that the start and the update check write in.
+    ''' Sets the suite's folders and makes those that the start, the update check and the
+    ''' technicians' archive write in.
     ''' </summary>
     Sub ImpostaCartelle()
         CartellaOK_Geo = My.Computer.FileSystem.SpecialDirectories.MyDocuments & "\OK_GEO"
@@ -39,6 +40,7 @@ Module OK_Geo
         PercorsoWindows = Environment.GetFolderPath(Environment.SpecialFolder.Windows)
         Directory.CreateDirectory(CartellaOK_Geo & "\temp")
         Directory.CreateDirectory(CartellaOK_Geo & "\tempdocfa")
+        Directory.CreateDirectory(CartellaOK_GeoRISORSE)
     End Sub
 
     ''' <summary>

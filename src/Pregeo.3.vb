@@ -19,7 +19,7 @@ Partial Module Pregeo
             DatiRedattore = "DATI REDATTORE]" & vbNewLine & "cognome=" & .TecnicoCognome & vbNewLine & "nome=" & .TecnicoNome & vbNewLine & "qualifica=" & .TecnicoQualifica & vbNewLine & "provincia=" & .TecnicoProvincia & vbNewLine & "sigla prov.=" & .TecnicoSiglaProvincia & vbNewLine & "codc=" & .TecnicoCodiceFiscale & vbNewLine & "numero=" & .TecnicoNumeroIscrizione & vbNewLine
 
             .Tecnico = .TecnicoCognome & " " & .TecnicoNome
-            DatiTecnico = "DATI TECNICO]" & vbNewLine & "nome=" & .Tecnico
+            DatiTecnico = "DATI TECNICO]" & vbNewLine & "nome=" & .Tecnico & vbNewLine
 
             LastProt = "LAST_PROT]" & vbNewLine & "ultimoprot=" & .NomeLibrettoDat & vbNewLine
         End With
