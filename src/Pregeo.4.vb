@@ -42,7 +42,7 @@ Partial Module Pregeo
                 ' The INI and TAF copies reuse the archive's name stem, so all three files of one
                 ' backup share the same timestamp.
                 nomefile = Replace(nomefile, "ARCH2.DB", "PREGEO.INI")
-                My.Computer.FileSystem.CopyFile(PercorsoWindows & "\pregeo.INI", PercorsoArch2 & "\" & nomefile)
+                My.Computer.FileSystem.CopyFile(PercorsoWindows & "\pregeo.ini", PercorsoArch2 & "\" & nomefile)
                 If Dir(DrivePregeoProg & "\fiducial\dati\taf.DB") <> "" Then
                     nomefile = Replace(nomefile, "PREGEO.INI", "TAF.DB")
                     My.Computer.FileSystem.CopyFile(DrivePregeoProg & "\fiducial\dati\taf.DB", PercorsoArch2 & "\" & nomefile)

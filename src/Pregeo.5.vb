@@ -94,7 +94,7 @@ Partial Module Pregeo
             ' The pipes around the code make it match a whole field, not part of a longer one.
             If InStr(Estratto, "|" & PDF_CodiceEstratto & "|") > 0 Then
                 Elenco = X1(I)
-                Dim X2 As Object = Split(Elenco, "\")
+                Dim X2 As Object = Split(Replace(Elenco, "/", "\"), "\")
                 LibrettoSplit.EstrattoNome = X2(UBound(X2))
                 Exit For
             End If

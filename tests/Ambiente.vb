@@ -28,7 +28,7 @@ Module Ambiente
                                    If Not F.Modal OrElse Coda.Count = 0 Then Continue For
                                    Dim B As Button = Bottone(F, Coda.Peek())
                                    If B Is Nothing Then Continue For
-                                   Visti.Add(Testi(F))
+                                   Visti.Add(Testi(F) & Campi(F))
                                    Coda.Dequeue()
                                    B.PerformClick()
                                    Exit For
@@ -57,6 +57,15 @@ Module Ambiente
             If B IsNot Nothing Then Return B
         Next
         Return Nothing
+    End Function
+
+    ''' <summary>The texts that a dialog draws itself, such as Mono's message box, are in its fields.</summary>
+    Private Function Campi(F As Form) As String
+        Dim T As String = ""
+        For Each Campo As Reflection.FieldInfo In F.GetType().GetFields(Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+            If Campo.FieldType Is GetType(String) Then T &= "|" & CStr(Campo.GetValue(F))
+        Next
+        Return T
     End Function
 
     Private Function Testi(C As Control) As String
