@@ -288,12 +288,12 @@ Module RoutineComuni
     End Sub
 
     Sub MakeTrasparent()
-        Dim originalImage As Bitmap = New Bitmap(FileRemoto)
+        Dim originalImage As Bitmap = New Bitmap(FileRemoto.Replace("\"c, Path.DirectorySeparatorChar))
         Dim rect As Rectangle = New Rectangle(0, 0, originalImage.Width, originalImage.Height)
         If Dir(FileLocale, FileAttribute.Normal) <> "" Then Kill(FileLocale)
         Dim clonedBitmap As Bitmap = originalImage.Clone(rect, Imaging.PixelFormat.Format1bppIndexed)
         originalImage.Dispose()
-        clonedBitmap.Save(FileLocale)
+        clonedBitmap.Save(FileLocale.Replace("\"c, Path.DirectorySeparatorChar))
         clonedBitmap.Dispose()
     End Sub
 

@@ -44,11 +44,12 @@ Module OK_Geo
     End Sub
 
     ''' <summary>
-    ''' Brings FileRemoto into FileLocale. A failed download leaves no file and does not stop the
-    ''' caller, which checks for the file afterwards.
+    ''' Brings FileRemoto into FileLocale, making its folder as Windows does. A failed download
+    ''' leaves no file and does not stop the caller, which checks for the file afterwards.
     ''' </summary>
     Public Sub DownLoadDiretto()
         Try
+            Directory.CreateDirectory(Path.GetDirectoryName(FileLocale.Replace("\"c, Path.DirectorySeparatorChar)))
             My.Computer.Network.DownloadFile(FileRemoto, FileLocale, "", "", False, 100000, True)
         Catch ex As Exception
             If File.Exists(FileLocale) Then File.Delete(FileLocale)

@@ -1,7 +1,7 @@
 ' Stand-ins of stubs/: one program copied under each name that the code starts. Its own file name
 ' chooses the part that runs: Stubs.exe is the download server, IOPRE.exe Pregeo's import helper,
 ' OK_pdftopng.exe the PDF renderer; under any other name (OK_BackGeo.exe, OK_GEOMAPPA.EXE,
-' OK_SalvaIstantanea.EXE, NOTEPAD.EXE, regsvr32, xdg-open) it only records that it was started.
+' OK_SalvaIstantanea.EXE, NOTEPAD.EXE, regsvr32) it only records that it was started.
 Module Avvio
     Sub Main(Argomenti As String())
         ' Mono puts the working folder before a path that starts with "\" (the root, on Windows).
