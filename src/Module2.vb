@@ -59,7 +59,7 @@ Module Module2
 
     End Sub
     ''' <summary>
-    ''' Clears the old plan images, then takes the DOCFA folder from OK_GeoPlan.TXT. If ncusto.dat
+    ''' Clears the old plan images, then takes the DOCFA folder from OK_GeoPlan.TXT. If NCUSTO.DAT
     ''' is not there, it asks for a folder.
     ''' </summary>
     Sub CaricaCartellaDefaultDocfa()
