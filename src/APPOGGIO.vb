@@ -110,13 +110,13 @@ Module RoutineComuni
         Dim NonChiederloPiu As String
         NonChiederloPiu = ""
         If Logato > 0 Then
-            If Dir(CartellaOK_Geo & "\RISORSE\CFG\NONCHIEDERMELO_PIU.TXT", FileAttribute.Normal) <> "" Then
-                NonChiederloPiu = My.Computer.FileSystem.ReadAllText(CartellaOK_Geo & "\RISORSE\CFG\NONCHIEDERMELO_PIU.TXT")
+            If Dir(CartellaOK_Geo & "\risorse\cfg\NONCHIEDERMELO_PIU.TXT", FileAttribute.Normal) <> "" Then
+                NonChiederloPiu = My.Computer.FileSystem.ReadAllText(CartellaOK_Geo & "\risorse\cfg\NONCHIEDERMELO_PIU.TXT")
             End If
 
             Shell("RunDll32.exe InetCpl.cpl,ClearMyTracksByProcess 260", AppWinStyle.Hide)
             FileRemoto = "https://www.software.example/rete/moduli/" & Modulo
-            FileLocale = CartellaOK_Geo & "\temp\" & Modulo
+            FileLocale = CartellaOK_Geo & "\TEMP\" & Modulo
             If NonChiederloPiu = "1" Then
                 If Dir(FileLocale, FileAttribute.Normal) <> "" Then Kill(FileLocale)
                 DownLoadDiretto()
@@ -136,13 +136,13 @@ Module RoutineComuni
         NonChiederloPiu = ""
         If Logato > 0 Then
 
-            If Dir(CartellaOK_Geo & "\RISORSE\CFG\NONCHIEDERMELO_PIU.TXT", FileAttribute.Normal) <> "" Then
-                NonChiederloPiu = My.Computer.FileSystem.ReadAllText(CartellaOK_Geo & "\RISORSE\CFG\NONCHIEDERMELO_PIU.TXT")
+            If Dir(CartellaOK_Geo & "\risorse\cfg\NONCHIEDERMELO_PIU.TXT", FileAttribute.Normal) <> "" Then
+                NonChiederloPiu = My.Computer.FileSystem.ReadAllText(CartellaOK_Geo & "\risorse\cfg\NONCHIEDERMELO_PIU.TXT")
             End If
 
             Shell("RunDll32.exe InetCpl.cpl,ClearMyTracksByProcess 260", AppWinStyle.Hide)
             FileRemoto = "https://www.software.example/rete/moduli/" & Modulo
-            FileLocale = CartellaOK_Geo & "\temp\" & Modulo
+            FileLocale = CartellaOK_Geo & "\TEMP\" & Modulo
             If NonChiederloPiu = "1" Then
                 If Dir(FileLocale, FileAttribute.Normal) <> "" Then Kill(FileLocale)
                 DownLoadDiretto()
@@ -247,7 +247,7 @@ Module RoutineComuni
 
     Public Sub EStraiPNGDAPDF(ByRef NOmeFilePDF As String)
         Dim qwqw As Process
-        Dim MiaString As String = UCase(NOmeFilePDF)
+        Dim MiaString As String = NOmeFilePDF
         Dim Ciccio = ""
         Dim NomeNoEstPdf As String
         Dim NomeNoEstPdf1 As String

@@ -65,8 +65,8 @@ Module Module2
     Sub CaricaCartellaDefaultDocfa()
 
         ' Dir returns "" for a missing file, so Kill runs only on files that exist.
-        If Dir(OK_Geo.CartellaOK_Geo & "\temp\plani.emp") <> "" Then Kill(OK_Geo.CartellaOK_Geo & "\temp\plani.emp")
-        If Dir(OK_Geo.CartellaOK_Geo & "\temp\plani.png") <> "" Then Kill(OK_Geo.CartellaOK_Geo & "\temp\plani.png")
+        If Dir(OK_Geo.CartellaOK_Geo & "\TEMP\plani.emp") <> "" Then Kill(OK_Geo.CartellaOK_Geo & "\TEMP\plani.emp")
+        If Dir(OK_Geo.CartellaOK_Geo & "\TEMP\plani.png") <> "" Then Kill(OK_Geo.CartellaOK_Geo & "\TEMP\plani.png")
 
 
         CartellaDocfa = "C:\Docfa4"

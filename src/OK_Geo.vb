@@ -36,9 +36,9 @@ Module OK_Geo
     ''' </summary>
     Sub ImpostaCartelle()
         CartellaOK_Geo = My.Computer.FileSystem.SpecialDirectories.MyDocuments & "\OK_GEO"
-        CartellaOK_GeoRISORSE = CartellaOK_Geo & "\RISORSE"
+        CartellaOK_GeoRISORSE = CartellaOK_Geo & "\risorse"
         PercorsoWindows = Environment.GetFolderPath(Environment.SpecialFolder.Windows)
-        Directory.CreateDirectory(CartellaOK_Geo & "\temp")
+        Directory.CreateDirectory(CartellaOK_Geo & "\TEMP")
         Directory.CreateDirectory(CartellaOK_Geo & "\tempdocfa")
         Directory.CreateDirectory(CartellaOK_GeoRISORSE)
     End Sub

@@ -6,8 +6,8 @@ Partial Module Pregeo
         Dim i, x As Integer
         Dim Appoggio, Appoggio1, Appoggio2 As Object
 
-        If Dir(CartellaOK_Geo & "\RISORSE\CFG\NONCHIEDERMELO_PIU.TXT") <> "" Then
-            AppoggioTexT = My.Computer.FileSystem.ReadAllText(CartellaOK_Geo & "\RISORSE\CFG\NONCHIEDERMELO_PIU.TXT")
+        If Dir(CartellaOK_Geo & "\risorse\cfg\NONCHIEDERMELO_PIU.TXT") <> "" Then
+            AppoggioTexT = My.Computer.FileSystem.ReadAllText(CartellaOK_Geo & "\risorse\cfg\NONCHIEDERMELO_PIU.TXT")
             If AppoggioTexT = "1" Then : AggAuto = 1
             Else : AggAuto = 0
             End If
@@ -715,14 +715,14 @@ Partial Module Pregeo
         If ATT.IsReadOnly Then ATT.IsReadOnly = False
 
 
-        CartellaEstratti = DrivePregeoProg & "\pregeo\ESTRATTI\"
+        CartellaEstratti = DrivePregeoProg & "\pregeo\estratti\"
         Directory.CreateDirectory(CartellaEstratti)
 
-        Directory.CreateDirectory(DrivePregeoProg & "\pregeo\ARCH\")
+        Directory.CreateDirectory(DrivePregeoProg & "\pregeo\arch\")
         Directory.CreateDirectory(DrivePregeoProg & "\pregeo\DATI\")
-        Directory.CreateDirectory(DrivePregeoProg & "\FIDUCIAL\DATI\")
-        Directory.CreateDirectory(DrivePregeoProg & "\FIDUCIAL\Modulistica\")
-        Directory.CreateDirectory(DrivePregeoProg & "\FIDUCIAL\MONOGRAFIE\")
+        Directory.CreateDirectory(DrivePregeoProg & "\fiducial\dati\")
+        Directory.CreateDirectory(DrivePregeoProg & "\fiducial\Modulistica\")
+        Directory.CreateDirectory(DrivePregeoProg & "\fiducial\MONOGRAFIE\")
         Directory.CreateDirectory(CartellaOK_Geo & "\ARCHIVI\EstrattiPDF\")
         Directory.CreateDirectory(CartellaOK_Geo & "\ARCHIVI\LibrettiPDF\")
         Directory.CreateDirectory(CartellaOK_Geo & "\ARCHIVI\PlanimetriePDF\")

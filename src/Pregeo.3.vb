@@ -238,7 +238,7 @@ Partial Module Pregeo
         Temp = Environ("temp")
         AppPath = My.Computer.FileSystem.SpecialDirectories.MyDocuments & "\OK_GEO"
         My.Computer.FileSystem.WriteAllText(Temp & "\CARTELLADOCUMENTI.TXT", AppPath, False, System.Text.Encoding.ASCII)
-        My.Computer.FileSystem.WriteAllText(AppPath & "\CARTELLA_PREGEO.TXT", DrivePregeoProg & "\PREGEO", False, System.Text.Encoding.ASCII)
+        My.Computer.FileSystem.WriteAllText(AppPath & "\CARTELLA_PREGEO.TXT", DrivePregeoProg & "\pregeo", False, System.Text.Encoding.ASCII)
         ' Dir with vbDirectory returns an empty string when the folder is missing.
         If Dir(AppPath & "\TEMP", vbDirectory) = "" Then MkDir(AppPath & "\TEMP")
 

@@ -162,7 +162,7 @@ Partial Module Pregeo
         ' The output order is the two header lines, then the type 8 lines, then the type 7 lines,
         ' then all other lines.
         EstrattoDiMappaSMP = InvocazWin & SciccyClass & ScNcT & Intestazione
-        My.Computer.FileSystem.WriteAllText(CartellaOK_Geo & "\temp\Generastralcio.TXT", EstrattoDiMappaSMP, False, System.Text.Encoding.ASCII)
+        My.Computer.FileSystem.WriteAllText(CartellaOK_Geo & "\TEMP\Generastralcio.TXT", EstrattoDiMappaSMP, False, System.Text.Encoding.ASCII)
 
     End Sub
     Sub DecoTaf()

@@ -76,7 +76,7 @@ Partial Module Pregeo
 			.TecnicoCodiceFiscale = ""
 			.TecnicoNumeroIscrizione = ""
 			.Estratto = ""
-			.Proposta = ""
+			.Poligonali = ""
 			Misc = Split(.Libretto, vbCrLf)
 			' The last split element is skipped, which is empty only when the booklet ends with
 			' CrLf.

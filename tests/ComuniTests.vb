@@ -11,7 +11,7 @@ Public Class ComuniTests
         Assert.True(File.Exists(Log))
         RoutineComuni.Modulo = "OK_GEOMAPPA.EXE"
         ScaricaSoloModulo()
-        Assert.False(File.Exists(OK_Geo.CartellaOK_Geo & "\temp\OK_GEOMAPPA.EXE"))
+        Assert.False(File.Exists(OK_Geo.CartellaOK_Geo & "\TEMP\OK_GEOMAPPA.EXE"))
     End Sub
 
     <Fact>
@@ -31,11 +31,11 @@ Public Class ComuniTests
 
     <Fact>
     Public Sub EstraiPngDaPdfMetteIlPngAccantoAlPdf()
-        NuovoAmbiente()
-        File.WriteAllText("MAPPA.PDF", "%PDF-1.1" & vbLf & "1 0 obj<</Type/Catalog/Pages 2 0 R>>endobj" & vbLf & "2 0 obj<</Type/Pages/Kids[3 0 R]/Count 1>>endobj" & vbLf &
+        Dim Pdf As String = Path.Combine(NuovoAmbiente(), "mappa.pdf")
+        File.WriteAllText(Pdf, "%PDF-1.1" & vbLf & "1 0 obj<</Type/Catalog/Pages 2 0 R>>endobj" & vbLf & "2 0 obj<</Type/Pages/Kids[3 0 R]/Count 1>>endobj" & vbLf &
                           "3 0 obj<</Type/Page/Parent 2 0 R/MediaBox[0 0 100 50]>>endobj" & vbLf & "trailer<</Root 1 0 R>>" & vbLf & "%%EOF")
-        EStraiPNGDAPDF("MAPPA.PDF")
-        Using Immagine As New Drawing.Bitmap("MAPPA.PNG")
+        EStraiPNGDAPDF(Pdf)
+        Using Immagine As New Drawing.Bitmap(Path.ChangeExtension(Pdf, "PNG"))
             Assert.True(Immagine.Width > Immagine.Height)
         End Using
     End Sub
@@ -84,7 +84,9 @@ Public Class ComuniTests
         AzzeraFusione()
         Assert.False(File.Exists(OK_Geo.CartellaOK_Geo & "/risorse/Mappe.txt"))
         VerificaConnessione()
-        Assert.Equal(If(Net.NetworkInformation.NetworkInterface.GetIsNetworkAvailable(), 1, -1), RoutineComuni.Connessione)
+        Dim Rete As Boolean = Array.Exists(Net.NetworkInformation.NetworkInterface.GetAllNetworkInterfaces(),
+            Function(N) N.OperationalStatus = Net.NetworkInformation.OperationalStatus.Up AndAlso N.NetworkInterfaceType <> Net.NetworkInformation.NetworkInterfaceType.Loopback)
+        Assert.Equal(If(Rete, 1, -1), RoutineComuni.Connessione)
     End Sub
 
     <Fact>

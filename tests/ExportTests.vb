@@ -33,7 +33,7 @@ Public Class ExportTests
         SalvaLibrettoInPregeo()
         Assert.Equal("RM", File.ReadAllText(Path.Combine(Cartella, "pregeo", "default")))
         Assert.Contains("cognome=ROSSI" & vbCrLf, File.ReadAllText("/pregeo.ini"))
-        Dim Booklet As String = Path.Combine(Cartella, "PREGEO", "LIBRETTI", "2012345")
+        Dim Booklet As String = Path.Combine(Cartella, "pregeo", "LIBRETTI", "2012345")
         Assert.Equal({Libretto, "1", "E2.EMP", "ROSSI MARIO" & vbCrLf, "0|PG20|12345|a|b|c|"},
                      {"LIBRETTO.DAT", "INDICE.TXT", "ESTRATTO.TXT", "POSSESSORI.TXT", "SUR.TXT"}.Select(Function(N) File.ReadAllText(Path.Combine(Booklet, N))).ToArray())
         Assert.Equal(LibrettoTests.Righe("6|ESTRATTO DI MAPPA|", "", "8|12|a|", "7|3|1|2|3|NC|12|12|100|", "7|0|4|5|", "7|2|1|2|NC|15+|15+|50|",

@@ -20,6 +20,9 @@ Public Class LibrettoTests
             "7|3|1|2|3|", "6|prima del sette|", "7|2|4|5|", Relazione, "8|PF01/0010/H501|", Censuario, "6|<EMP>ESTR.EMP|",
             "6|<FIS>RSSMRA|", "6|<ISC>1234|", "6|<MAI>a@b.it|", "6|<TEL>06123|", "6|<TIT>ROSSI MARIO|", "6|<TIT>BIANCHI ANNA|"),
             Pregeo.LibrettoSplit.Libretto)
+        Pregeo.LibrettoSplit.Libretto = Righe("0|PG20|2|", "3|seconda|", "9|fine|")
+        EsplodiLibretto()
+        Assert.Equal(Righe("3|seconda|"), Pregeo.LibrettoSplit.Poligonali)
     End Sub
 
     <Fact>
@@ -42,7 +45,7 @@ Public Class LibrettoTests
         Pregeo.MappaliDaStralciare = "12"
         GeneraStralcio()
         Assert.Equal(Righe("INVOCAZIONE", "CONVENZIONE", "8|12|a|", "8|PF01/0010/H501|c|", "7|3|1|2|3|NC|12|12|100|", "7|0|4|5|", "6|DITTA|", "6|FINE|"),
-                     File.ReadAllText(OK_Geo.CartellaOK_Geo & "\temp\Generastralcio.TXT"))
+                     File.ReadAllText(OK_Geo.CartellaOK_Geo & "\TEMP\Generastralcio.TXT"))
     End Sub
 
     <Fact>

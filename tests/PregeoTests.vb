@@ -21,6 +21,15 @@ Public Class PregeoTests
         Return Pregeo
     End Function
 
+    ''' <summary>CaricaRisorsePregeo on Pregeo's drive "." in the test's folder, comunt.dat from pregeo\arch or the server.</summary>
+    Public Shared Sub CaricaRisorse(Cartella As String)
+        TogliDaApp("comunt.dat")
+        SulServer("downloads.example/rete/files/comunt.txt", "@ROMA                    RM@")
+        File.WriteAllText("/pregeo.ini", "[DISCHI]" & vbCrLf & "DskAPPLexe=." & vbCrLf)
+        CaricaRisorsePregeo()
+        Environment.CurrentDirectory = Cartella
+    End Sub
+
     Private Shared Sub TogliDaApp(ParamArray Nomi As String())
         For Each N As String In Nomi
             File.Delete(Path.Combine(Application.StartupPath, N))
@@ -53,10 +62,7 @@ Public Class PregeoTests
         Dim Cartella As String = NuovoAmbiente()
         Dim Arch As String = Path.Combine(InstallaPregeo(Cartella), "arch")
         File.WriteAllText(Path.Combine(Arch, "comunt.dat"), "@LATINA                  LT@")
-        TogliDaApp("comunt.dat")
-        File.WriteAllText("/pregeo.ini", "[DISCHI]" & vbCrLf & "DskAPPLexe=." & vbCrLf)
-        CaricaRisorsePregeo()
-        Environment.CurrentDirectory = Cartella
+        CaricaRisorse(Cartella)
         Pregeo.DrivePregeoADA = "D:"
         Pregeo.DrivePregeoTMP = "E:"
         Pregeo.MisurateAssociate = "DIST.TXT"
@@ -84,7 +90,7 @@ Public Class PregeoTests
 
     <Fact>
     Public Sub ArchiviaTecnicoAggiungeUnNuovoESostituisceUnoNoto()
-        NuovoAmbiente()
+        CaricaRisorse(NuovoAmbiente())
         SplitTecnico("rossi mario|GEOMETRA|ROMA|RSSMRA|1234|RM|r@x.it|06123")
         ArchiviaTecnico()
         SplitTecnico("BIANCHI ANNA|ARCHITETTO")
@@ -147,10 +153,9 @@ Public Class PregeoArchiviTests
         Assert.Equal({"RSSMRA", "COD123", "ROSSI" & vbCrLf & "BIANCHI", "RSSMRA" & vbCrLf & "X" & vbCrLf & "COD123" & vbCrLf & "ZA" & vbCrLf & "B"},
                      {PDF_CodiceFiscale, PDF_CodiceEstratto, PDF_Possessori, PDF_Varie})
 
-        Dim Cartella As String = NuovoAmbiente()
-        Dim Estratti As String = Path.Combine(PregeoTests.InstallaPregeo(Cartella), "estratti")
-        File.WriteAllText(Path.Combine(Estratti, "E1.EMP"), "|ALTRO|")
-        File.WriteAllText(Path.Combine(Estratti, "E2.EMP"), "7|x|COD123|y|")
+        PregeoTests.CaricaRisorse(NuovoAmbiente())
+        File.WriteAllText(CartellaEstratti & "E1.EMP", "|ALTRO|")
+        File.WriteAllText(CartellaEstratti & "E2.EMP", "7|x|COD123|y|")
         TrovaEstrattoDaCodiceEstratto()
         Assert.Equal("E2.EMP", OK_GeoPlanimetrie.Pregeo.LibrettoSplit.EstrattoNome)
         PDF_CodiceEstratto = "NESSUNO"
