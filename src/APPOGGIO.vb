@@ -122,7 +122,7 @@ Module RoutineComuni
                 DownLoadDiretto()
                 If Dir(FileLocale, FileAttribute.Normal) = "" Then
                     MsgBox("Il file " & FileLocale & vbCrLf & vbCrLf & " NON è stato trovato!")
-                    FileLocale = FileLocale = Application.StartupPath & "\" & Modulo
+                    FileLocale = Application.StartupPath & "\" & Modulo
                 Else
                     FileCopy(FileLocale, Application.StartupPath & "\" & Modulo)
                 End If
@@ -149,7 +149,7 @@ Module RoutineComuni
 
                 If Dir(FileLocale, FileAttribute.Normal) = "" Then
                     MsgBox("Il file " & FileLocale & vbCrLf & vbCrLf & " NON è stato trovato!")
-                    FileLocale = FileLocale = Application.StartupPath & "\" & Modulo
+                    FileLocale = Application.StartupPath & "\" & Modulo
                 Else
                     FileCopy(FileLocale, Application.StartupPath & "\" & Modulo)
                 End If
@@ -241,8 +241,8 @@ Module RoutineComuni
         Dim TempSplit
         TempSplit = Split(NomeIntero, ".")
         Estensione = TempSplit(UBound(TempSplit))
-        TempSplit = Split(TempSplit(0), "\")
-        NomeDelFile = TempSplit(UBound(TempSplit))
+        TempSplit = Split(Mid(NomeIntero, InStrRev(NomeIntero, "\") + 1), ".")
+        NomeDelFile = TempSplit(0)
     End Sub
 
     Public Sub EStraiPNGDAPDF(ByRef NOmeFilePDF As String)
@@ -272,6 +272,8 @@ Module RoutineComuni
         End If
 
         System.IO.File.Copy(NomeDelFile, My.Computer.FileSystem.SpecialDirectories.MyDocuments & "\OK_pdftopng.PDF", True)
+        System.IO.File.Delete(My.Computer.FileSystem.SpecialDirectories.MyDocuments & "\OK_pdftopng.PNG")
+        System.IO.File.Delete(My.Computer.FileSystem.SpecialDirectories.MyDocuments & "\OK_pdftopng1.PNG")
         qwqw = System.Diagnostics.Process.Start(Application.StartupPath & "\OK_pdftopng.exe")
         qwqw.WaitForExit()
 

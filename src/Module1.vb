@@ -67,6 +67,7 @@ Module Module1
         Call OK_Geo.DownLoadDiretto()
 
         PercoroLista = OK_Geo.CartellaOK_Geo & "\tempdocfa\aggiornamenti.txt"
+        If Dir(PercoroLista) = "" Then MsgBox("Il file " & PercoroLista & vbCrLf & vbCrLf & " NON è stato trovato!") : Exit Sub
 
         Lista = My.Computer.FileSystem.ReadAllText(PercoroLista)
 
@@ -75,9 +76,10 @@ Module Module1
 
         Lista = ""
 
-        ' Drops piece 0 and the last piece. With 4 pieces (UBound 3) only pieces 1 and 2 are kept.
-        ' With fewer than 3 pieces the result is empty. Kept pieces are joined with no separator.
-        For indice = 1 To UBound(par) - 1
+        ' Drops piece 0, and the rest of the page after the last item. Kept pieces are joined with
+        ' no separator.
+        par(UBound(par)) = Split(par(UBound(par)), "</li>")(0) & "</li>"
+        For indice = 1 To UBound(par)
             Lista = Lista & Trim(par(indice))
         Next
 

@@ -19,6 +19,7 @@ Module Module2
                 ' The chosen folder is saved so that CaricaCartellaDefaultDocfa reads it on the
                 ' next start.
                 My.Computer.FileSystem.WriteAllText(OK_Geo.CartellaOK_Geo & "\OK_GeoPlan.TXT", CartellaDocfa, False, System.Text.Encoding.ASCII)
+                If File.Exists(CartellaDocfa & "\NCUSTO.DAT") Then DatiCuste = My.Computer.FileSystem.ReadAllText(CartellaDocfa & "\NCUSTO.DAT")
             Else
                 MsgBox("IL file NCUSTO.DAT NON è STATO TROVATO!")
                 End

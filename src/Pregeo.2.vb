@@ -20,7 +20,7 @@ Partial Module Pregeo
             PregeoINI = AppoggioTexT
             PregeoINI = Replace(PregeoINI, "[[", "[", 1)
             Appoggio = Split(PregeoINI, vbCrLf)
-            For i = 0 To UBound(Appoggio) - 1
+            For i = 0 To UBound(Appoggio)
                 If InStr(Appoggio(i), ";") <= 0 And Trim(Appoggio(i)) <> "" Then
                     ParametriINI = ParametriINI & Trim(Appoggio(i)) & vbCrLf
                 End If
@@ -62,7 +62,7 @@ Partial Module Pregeo
                 If InStr(Appoggio(x), "PROV_DI_COMP]") > 0 Then
                     ProvDiComp = Appoggio(x)
                     Appoggio1 = Split(ProvDiComp, "=")
-                    .PregeoSiglaProvDiComp = Appoggio1(1)
+                    .PregeoSiglaProvDiComp = Split(Appoggio1(1), vbCrLf)(0)
                 End If
                 If InStr(Appoggio(x), "TIPO_CATASTO]") > 0 Then
                     TipoCatasto = Appoggio(x)
@@ -207,7 +207,7 @@ Partial Module Pregeo
 "GO,GORIZIA" & vbCrLf &
 "GR,GROSSETO" & vbCrLf &
 "IM,IMPERIA" & vbCrLf &
-"Is,ISERNIA" & vbCrLf &
+"IS,ISERNIA" & vbCrLf &
 "KR,CROTONE" & vbCrLf &
 "LC,LECCO" & vbCrLf &
 "LE,LECCE" & vbCrLf &
@@ -414,7 +414,7 @@ Partial Module Pregeo
             FileLocale = Application.StartupPath & "\comunt.dat"
             FileRemoto = "https://downloads.example/rete/files/comunt.txt"
             DownLoadDiretto()
-            Comuni = My.Computer.FileSystem.ReadAllText(Application.StartupPath & "\comunt.dat")
+            If Dir(Application.StartupPath & "\comunt.dat") <> "" Then Comuni = My.Computer.FileSystem.ReadAllText(Application.StartupPath & "\comunt.dat")
         End If
 
 

@@ -34,7 +34,7 @@ Partial Module Pregeo
     ''' into pregeo.ini.
     ''' </summary>
     Public Sub SalvaProvinciaCompetenza()
-        ProvDiComp = "[PROV_DI_COMP]" & vbNewLine & "Provincia=" & LibrettoSplit.PregeoSiglaProvDiComp & vbNewLine
+        ProvDiComp = "PROV_DI_COMP]" & vbNewLine & "Provincia=" & LibrettoSplit.PregeoSiglaProvDiComp & vbNewLine
         My.Computer.FileSystem.WriteAllText(DrivePregeoProg & "\pregeo\default", LibrettoSplit.PregeoSiglaProvDiComp, False, System.Text.Encoding.ASCII)
         SalvaTecnicoInPregeoINI()
     End Sub
@@ -237,10 +237,10 @@ Partial Module Pregeo
         Dim Temp As String
         Temp = Environ("temp")
         AppPath = My.Computer.FileSystem.SpecialDirectories.MyDocuments & "\OK_GEO"
-        My.Computer.FileSystem.WriteAllText(Temp & "\CARTELLADOCUMENTI.TXT", AppPath, False, System.Text.Encoding.ASCII)
-        My.Computer.FileSystem.WriteAllText(AppPath & "\CARTELLA_PREGEO.TXT", DrivePregeoProg & "\pregeo", False, System.Text.Encoding.ASCII)
         ' Dir with vbDirectory returns an empty string when the folder is missing.
         If Dir(AppPath & "\TEMP", vbDirectory) = "" Then MkDir(AppPath & "\TEMP")
+        My.Computer.FileSystem.WriteAllText(Temp & "\CARTELLADOCUMENTI.TXT", AppPath, False, System.Text.Encoding.ASCII)
+        My.Computer.FileSystem.WriteAllText(AppPath & "\CARTELLA_PREGEO.TXT", DrivePregeoProg & "\pregeo", False, System.Text.Encoding.ASCII)
 
     End Sub
     Public Sub ComponiPF()
@@ -266,11 +266,11 @@ Partial Module Pregeo
 
         PFNomeDopo = UCase(PFNomeDopo)
         PF_arr = Split(PFNomeDopo, "/")
-        ' Val is 0 when the part starts with a letter. "A34" gives (65 - 55) * 100 + 34 = 1034.
+        ' Val is 0 when the part starts with a letter. "A234" gives (65 - 55) * 1000 + 234 = 10234.
         If Val(PF_arr(1)) = 0 Then
-            PF_num = Microsoft.VisualBasic.Right(PF_arr(1), 2)
+            PF_num = Microsoft.VisualBasic.Right(PF_arr(1), 3)
             PF_let = Left(PF_arr(1), 1)
-            PF_arr(1) = Format(((Asc(PF_let) - 55) * 100) + Val(PF_num), "######")
+            PF_arr(1) = Format(((Asc(PF_let) - 55) * 1000) + Val(PF_num), "######")
             PF_arr(1) = Trim(PF_arr(1))
         End If
         PFNomePrima = Join(PF_arr, "/")

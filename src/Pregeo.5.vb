@@ -54,7 +54,7 @@ Partial Module Pregeo
                     Array = Split(Array4, "<nr>")
                     Dim A As Long
                     For A = 0 To UBound(Array)
-                        Array4 = Replace(Array(A), "9|", "")
+                        Array4 = Replace(Array(A), "9|", "", 1, 1)
                         Array4 = Replace(Array4, "|", "")
                         Array(A) = Array4
                     Next
@@ -124,6 +124,7 @@ Partial Module Pregeo
             miaFinestra = Process.Start(miaStartInfo)
             ' The list file must be complete before it is read below.
             miaFinestra.WaitForExit()
+            miaFinestra.Dispose()
 
 
             TestoFile = My.Computer.FileSystem.ReadAllText(CartellaOK_Geo & "\TEMP\ELENCO_LIBRETTI.TXT")
@@ -160,6 +161,7 @@ Partial Module Pregeo
 
             miaFinestra = Process.Start(miaStartInfo)
             miaFinestra.WaitForExit()
+            miaFinestra.Dispose()
 
 
         End If

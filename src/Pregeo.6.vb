@@ -240,9 +240,8 @@ Partial Module Pregeo
 
 			If ArchivioTecnici <> "" Then
 				For k = 0 To UBound(Misc) - 1
-					' The match is a substring test on "name|", so every line containing it is
-					' replaced.
-					If InStr(Misc(k), .Tecnico & "|") > 0 Then
+					' A line is replaced when it starts with "name|".
+					If InStr(Misc(k), .Tecnico & "|") = 1 Then
 						Misc(k) = RiGAAA
 						ArchivioTecnici = Join(Misc, vbCrLf)
 						Trovato = True
@@ -288,9 +287,7 @@ Partial Module Pregeo
 		Dim j As Int32
 		Dim x1, y1, x2, y2, Sy12, Dx21 As Double
 
-		' Execution continues after the messages, so the loop still runs on fewer than three
-		' points.
-		If ListaGaussx.Count < 3 Then MsgBox(ListaGaussx.Count) : MsgBox("Poligono Virtuale. Area 0") : AreaGauss = 0
+		If ListaGaussx.Count < 3 Then MsgBox(ListaGaussx.Count) : MsgBox("Poligono Virtuale. Area 0") : AreaGauss = 0 : Exit Sub
 		' The first vertex is appended to close the ring, so both lists gain one point on every
 		' call and the last edge runs back to the start.
 		ListaGaussx.Add(ListaGaussx.Item(0))

@@ -20,14 +20,14 @@ Partial Module Pregeo
             If Not Mid(SplitEstratto7(conta), 1, 4) = "7|0|" Then
                 j = Split(SplitEstratto7(conta), "|")
                 ' The parcel is the fourth field from the end, with any "+" removed before
-                ' matching.
+                ' matching a whole item of the comma-separated ParticelleAssociate.
                 AppoggioCampo = j(UBound(j) - 3)
                 AppoggioCampo = Replace(AppoggioCampo, "+", "")
-                If InStr(ParticelleAssociate, AppoggioCampo) > 0 Then NewStringa = NewStringa & SplitEstratto7(conta) & vbCrLf
+                If InStr("," & ParticelleAssociate & ",", "," & AppoggioCampo & ",") > 0 Then NewStringa = NewStringa & SplitEstratto7(conta) & vbCrLf
             Else
                 ' A "7|0|" line has no parcel of its own, so it follows the parcel of the line
                 ' before it.
-                If InStr(ParticelleAssociate, AppoggioCampo) > 0 Then NewStringa = NewStringa & SplitEstratto7(conta) & vbCrLf
+                If InStr("," & ParticelleAssociate & ",", "," & AppoggioCampo & ",") > 0 Then NewStringa = NewStringa & SplitEstratto7(conta) & vbCrLf
             End If
         Next
         LibrettoSplit.Estratto7 = NewStringa

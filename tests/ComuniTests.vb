@@ -38,6 +38,12 @@ Public Class ComuniTests
         Using Immagine As New Drawing.Bitmap(Path.ChangeExtension(Pdf, "PNG"))
             Assert.True(Immagine.Width > Immagine.Height)
         End Using
+        Dim Rotto As String = Path.Combine(Path.GetDirectoryName(Pdf), "rotto.pdf")
+        File.WriteAllText(Rotto, "non un PDF")
+        Dim Visti = Rispondi("OK")
+        EStraiPNGDAPDF(Rotto)
+        Assert.Contains("Non è stato trovato!", Visti(0))
+        Assert.False(File.Exists(Path.ChangeExtension(Rotto, "PNG")))
     End Sub
 
     <Fact>

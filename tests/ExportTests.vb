@@ -47,6 +47,10 @@ Public Class ExportTests
         SalvaLibrettoInPregeo()
         Assert.Contains("Libretto esistente in Pregeo! Sovrascrivere?", Visti(0))
         Assert.Equal("7", File.ReadAllText(Path.Combine(Booklet, "INDICE.TXT")))
+
+        Directory.Delete(OK_Geo.CartellaOK_Geo, True)
+        ConfiguraIOPRE()
+        Assert.Equal(".\pregeo", File.ReadAllText(OK_Geo.CartellaOK_Geo & "\CARTELLA_PREGEO.TXT"))
     End Sub
 
     <Fact>

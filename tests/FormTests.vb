@@ -12,14 +12,18 @@ Public Class FormTests
         F.Show()
         Clicca(F, "Ok Geo Aggiorni..")
         Dim Lista As String = OK_Geo.CartellaOK_Geo & "\tempdocfa\aggiornamenti.txt"
-        Assert.Equal("1 prima" & vbLf & "2 novit?" & vbLf & "3 terza" & vbLf, File.ReadAllText(Lista))
+        Assert.Equal("1 prima" & vbLf & "2 novit?" & vbLf & "3 terza" & vbLf & "4 ultima", File.ReadAllText(Lista))
         Attendi(Function() File.Exists(Log))
         Assert.EndsWith("aggiornamenti.txt" & vbLf, File.ReadAllText(Log))
         F.Close()
 
         File.WriteAllText(Pagina, "<ul><li>in data 1 sola</li></ul>")
         VerificaAggiornamenti()
-        Assert.Equal("", File.ReadAllText(Lista))
+        Assert.Equal("1 sola", File.ReadAllText(Lista))
+        File.Delete(Pagina)
+        Dim Visti = Rispondi("OK")
+        VerificaAggiornamenti()
+        Assert.Contains("NON è stato trovato!", Visti(0))
     End Sub
 
     <Fact>
@@ -48,6 +52,10 @@ Public Class FormTests
         CaricaCartellaDefaultDocfa()
         Assert.Equal(Giusta, Module1.CartellaDocfa)
         Assert.Equal(Giusta, File.ReadAllText(OK_Geo.CartellaOK_Geo & "\OK_GeoPlan.TXT"))
+        Module1.CartellaDocfa = Path.Combine(Cartella, "vuota")
+        Rispondi("OK", "OK")
+        CaricaDocfa()
+        Assert.Equal("D00001", Global.OK_GeoPlanimetrie.My.MyProject.Forms.Form6.DataGridView1.Rows(0).Cells(0).Value)
     End Sub
 
     <Fact>

@@ -31,7 +31,7 @@ Public Class LibrettoTests
         Pregeo.LibrettoSplit = New SplitLibretto()
         Pregeo.ParticelleAssociate = "12"
         With Pregeo.LibrettoSplit
-            .Estratto7 = Righe("7|3|1|2|3|NC|12|12|100|", "7|0|4|5|", "7|3|1|2|3|NC|15|15|200|", "7|0|6|", "7|2|1|2|NC|12+|12+|50|")
+            .Estratto7 = Righe("7|3|1|2|3|NC|12|12|100|", "7|0|4|5|", "7|3|1|2|3|NC|15|15|200|", "7|0|6|", "7|2|1|2|NC|12+|12+|50|", "7|3|1|2|3|NC|1|1|300|")
             .Estratto0 = "E0|" : .Estratto8 = "E8|" : .EstrattoPF8 = "PF8|" : .EstrattoDITTA = "DI|" : .EstrattoPARTICELLA = "PA|"
             .EstrattoPFCART = "PC|" : .EstrattoDISTANZA = "DS|" : .EstrattoDISTORSIONE = "DT|" : .EstrattoSCALAORIGINARIA = "SO|" : .EstrattoINQUADRAMENTO = "IN|"
         End With
@@ -77,9 +77,9 @@ Public Class LibrettoTests
         Pregeo.PFNomePrima = "PF12/10234/H501"
         ComponiPF()
         Assert.Equal("PF12/A234/H501", Pregeo.PFNomeDopo)
-        Pregeo.PFNomeDopo = "pf12/a34/h501"
+        Pregeo.PFNomeDopo = "pf12/a234/h501"
         ScomponiPF()
-        Assert.Equal("PF12/1034/H501", Pregeo.PFNomePrima)
+        Assert.Equal("PF12/10234/H501", Pregeo.PFNomePrima)
         Pregeo.PFNomePrima = "PF12/0450/H501"
         ComponiPF()
         Assert.Equal("PF12/0450/H501", Pregeo.PFNomeDopo)
@@ -99,6 +99,11 @@ Public Class LibrettoTests
         Riga = "7|12|1|2|3|4|5|6|7|8|9|10|11|12|"
         JoinSette(Riga, "12")
         Assert.Equal("7|12|1|2|3|4|5|6|7|8|9|10|NC|12|12|3|" & vbCrLf & "7|0|11|12|NC|" & vbCrLf, Riga)
+        Pregeo.ListaGaussx.Clear() : Pregeo.ListaGaussy.Clear()
+        Dim Visti = Rispondi("OK", "OK")
+        CalcoloAreaGauss()
+        Assert.Contains("Poligono Virtuale. Area 0", Visti(1))
+        Assert.Equal(0.0, Pregeo.AreaGauss)
     End Sub
 
     Public Shared Function Righe(ParamArray Testi As String()) As String

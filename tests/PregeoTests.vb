@@ -55,6 +55,11 @@ Public Class PregeoTests
         Assert.Equal(1, Pregeo.PregeoSiNo)
         Assert.Equal("DXF1", File.ReadAllText(Path.Combine(Application.StartupPath, "OK_GeoMappa1.DXF")))
         Assert.False(File.Exists(Path.Combine(Application.StartupPath, "OK_GeoMappa2.DXF")))
+        TogliDaApp("comunt.dat")
+        File.Delete(Path.Combine(Server, "downloads.example/rete/files/comunt.txt"))
+        CaricaRisorsePregeo()
+        Environment.CurrentDirectory = Cartella
+        Assert.Equal("", Pregeo.Comuni)
     End Sub
 
     <Fact>
@@ -75,6 +80,7 @@ Public Class PregeoTests
             .NomeLibrettoDat = "PG2012345" : .PregeoSiglaProvDiComp = "LT"
         End With
         SalvaProvinciaCompetenza()
+        Assert.Contains(vbCrLf & "[PROV_DI_COMP]" & vbCrLf & "Provincia=LT" & vbCrLf & "[DATI TECNICO]", File.ReadAllText("/pregeo.ini"))
         Pregeo.LibrettoSplit = New SplitLibretto()
         Pregeo.DrivePregeoADA = "" : Pregeo.MisurateAssociate = "" : Pregeo.Default_GFSIZE = "" : Pregeo.Default_MessaggiOn = ""
         CaricaRisorsePregeo()
@@ -84,7 +90,7 @@ Public Class PregeoTests
         With Pregeo.LibrettoSplit
             Assert.Equal({"ROSSI", "MARIO", "GEOMETRA", "ROMA", "RM", "RSSMRA70A01H501X", "1234", "ROSSI MARIO"}, {.TecnicoCognome, .TecnicoNome, .TecnicoQualifica, .TecnicoProvincia, .TecnicoSiglaProvincia, .TecnicoCodiceFiscale, .TecnicoNumeroIscrizione, .Tecnico})
             Assert.Equal({"PG2012345", "2012345", "LT"}, {.NomeLibrettoDat, .PregeoProtocollo, .ProvinciaSigla})
-            Assert.StartsWith("LT", .PregeoSiglaProvDiComp)
+            Assert.Equal("LT", .PregeoSiglaProvDiComp)
         End With
     End Sub
 
@@ -97,7 +103,9 @@ Public Class PregeoTests
         ArchiviaTecnico()
         SplitTecnico("ROSSI MARIO|GEOMETRA|ROMA|RSSMRA|1234|RM|r@x.it|06999")
         ArchiviaTecnico()
-        Assert.Equal("ROSSI MARIO|GEOMETRA|ROMA|RSSMRA|1234|RM|r@x.it|06999|" & vbCrLf & "BIANCHI ANNA|ARCHITETTO|||||||" & vbCrLf,
+        SplitTecnico("ANNA|PERITO")
+        ArchiviaTecnico()
+        Assert.Equal("ROSSI MARIO|GEOMETRA|ROMA|RSSMRA|1234|RM|r@x.it|06999|" & vbCrLf & "BIANCHI ANNA|ARCHITETTO|||||||" & vbCrLf & "ANNA|PERITO|||||||" & vbCrLf,
                      File.ReadAllText(OK_Geo.CartellaOK_GeoRISORSE & "\TECNICI.txt"))
     End Sub
 End Class
