@@ -8,10 +8,8 @@ Imports System.Math
 Imports System.Drawing.Printing
 Imports System.IO
 Imports System.Net.NetworkInformation
-Imports Microsoft.Reporting.WinForms
 Imports System.Threading
 Imports System.Data.OleDb
-Imports IWshRuntimeLibrary
 Imports System.Runtime.InteropServices.Marshal
 
 Partial Module Pregeo
@@ -193,24 +191,20 @@ Module RoutineComuni
         ScaricaModulo()
     End Sub
 
-    Sub ChiudiPregeo(TempA As String)
+    Sub ChiudiPregeo(NomeProcesso As String)
         On Error Resume Next
-        For Each p As Process In Process.GetProcessesByName(TempA)
+        For Each p As Process In Process.GetProcessesByName(NomeProcesso)
             p.Kill()
         Next p
     End Sub
 
     Public Sub MostraVersione()
-        Dim T3X2 As String
+        Dim TestoVersione As String
         Dim FileName = Application.StartupPath & "\" & Application.ProductName
-        Dim FileCreationTime As DateTime = System.IO.File.GetCreationTime(FileName)
-        Dim fd = Path.Combine(FileName)
-
-        Dim fvi As FileVersionInfo = FileVersionInfo.GetVersionInfo(fd)
 
         Dim fv = FileVersionInfo.GetVersionInfo(FileName)
         Dim versionCompile = fv.FileVersion
-        T3X2 = "Titolo : " & vbTab & vbTab & My.Application.Info.Title & " V. " & "5.00" & vbCrLf & _
+        TestoVersione = "Titolo : " & vbTab & vbTab & My.Application.Info.Title & " V. " & "5.00" & vbCrLf & _
 "Descrizione : " & vbTab & My.Application.Info.Description & vbCrLf & _
             "Società : " & vbTab & vbTab & My.Application.Info.CompanyName & vbCrLf & _
             "Nome del File : " & vbTab & My.Application.Info.ProductName & vbCrLf & _
@@ -218,7 +212,7 @@ Module RoutineComuni
                   "Marchio : " & vbTab & My.Application.Info.Trademark & vbCrLf & _
                   "Compilato il : " & vbTab & versionCompile
 
-        MsgBox(T3X2)
+        MsgBox(TestoVersione)
     End Sub
 
     Public Sub TornaAGeomappa()
@@ -245,37 +239,31 @@ Module RoutineComuni
         NomeDelFile = TempSplit(0)
     End Sub
 
-    Public Sub EStraiPNGDAPDF(ByRef NOmeFilePDF As String)
-        Dim qwqw As Process
-        Dim MiaString As String = NOmeFilePDF
-        Dim Ciccio = ""
-        Dim NomeNoEstPdf As String
-        Dim NomeNoEstPdf1 As String
-        Dim NomeDelFile As String = MiaString
+    Public Sub EStraiPNGDAPDF(ByRef NomeFilePDF As String)
+        Dim ProcessoPdfToPng As Process
+        Dim NomeFilePNG = ""
         Dim TempSplit
-        TempSplit = Split(MiaString, ".")
+        TempSplit = Split(NomeFilePDF, ".")
         TempSplit(UBound(TempSplit)) = "PNG"
-        Ciccio = Join(TempSplit, ".")
-        NomeNoEstPdf = Ciccio
-        NomeNoEstPdf1 = NomeNoEstPdf
+        NomeFilePNG = Join(TempSplit, ".")
         On Error Resume Next
-        If System.IO.File.Exists(Ciccio) Then
+        If System.IO.File.Exists(NomeFilePNG) Then
             Dim rs As DialogResult
-            rs = MessageBox.Show(Ciccio & " Esistente!" & vbCrLf & _
+            rs = MessageBox.Show(NomeFilePNG & " Esistente!" & vbCrLf & _
                                  " Vuoi continuare e Sovrascrivere?", "File Estratto Esistente", MessageBoxButtons.YesNo, MessageBoxIcon.Warning)
             If rs = DialogResult.Yes Then
-                System.IO.File.Delete(Ciccio)
+                System.IO.File.Delete(NomeFilePNG)
             Else
                 Exit Sub
             End If
 
         End If
 
-        System.IO.File.Copy(NomeDelFile, My.Computer.FileSystem.SpecialDirectories.MyDocuments & "\OK_pdftopng.PDF", True)
+        System.IO.File.Copy(NomeFilePDF, My.Computer.FileSystem.SpecialDirectories.MyDocuments & "\OK_pdftopng.PDF", True)
         System.IO.File.Delete(My.Computer.FileSystem.SpecialDirectories.MyDocuments & "\OK_pdftopng.PNG")
         System.IO.File.Delete(My.Computer.FileSystem.SpecialDirectories.MyDocuments & "\OK_pdftopng1.PNG")
-        qwqw = System.Diagnostics.Process.Start(Application.StartupPath & "\OK_pdftopng.exe")
-        qwqw.WaitForExit()
+        ProcessoPdfToPng = System.Diagnostics.Process.Start(Application.StartupPath & "\OK_pdftopng.exe")
+        ProcessoPdfToPng.WaitForExit()
 
         FileRemoto = My.Computer.FileSystem.SpecialDirectories.MyDocuments & "\OK_pdftopng.PNG"
         FileLocale = My.Computer.FileSystem.SpecialDirectories.MyDocuments & "\OK_pdftopng1.PNG"
@@ -284,7 +272,7 @@ Module RoutineComuni
         If Not System.IO.File.Exists(My.Computer.FileSystem.SpecialDirectories.MyDocuments & "\OK_pdftopng1.PNG") Then
             MsgBox("Il file " & My.Computer.FileSystem.SpecialDirectories.MyDocuments & "\OK_pdftopng1.PNG" & vbCrLf & "Non è stato trovato!")
         Else
-            System.IO.File.Copy(My.Computer.FileSystem.SpecialDirectories.MyDocuments & "\OK_pdftopng1.PNG", NomeNoEstPdf1, True)
+            System.IO.File.Copy(My.Computer.FileSystem.SpecialDirectories.MyDocuments & "\OK_pdftopng1.PNG", NomeFilePNG, True)
         End If
 
     End Sub

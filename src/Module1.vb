@@ -42,9 +42,7 @@ Module Module1
     ''' </summary>
     Public Sub VerificaAggiornamenti()
         Dim Lista As String
-        Dim SITO As String
-        Dim FileLocale As String
-        Dim PercoroLista As String
+        Dim PercorsoLista As String
         Dim par
         Dim indice As Integer
 
@@ -57,19 +55,16 @@ Module Module1
             Exit Sub
         End Try
 
-        SITO = "https://www.agenziaentrate.gov.it/portale/web/guest/software-docfa-4005"
-        FileLocale = OK_Geo.CartellaOK_Geo & "\tempdocfa\aggiornamenti.txt"
-
-        OK_Geo.FileRemoto = SITO
-        OK_Geo.FileLocale = FileLocale
+        PercorsoLista = OK_Geo.CartellaOK_Geo & "\tempdocfa\aggiornamenti.txt"
+        OK_Geo.FileRemoto = "https://www.agenziaentrate.gov.it/portale/web/guest/software-docfa-4005"
+        OK_Geo.FileLocale = PercorsoLista
 
 
         Call OK_Geo.DownLoadDiretto()
 
-        PercoroLista = OK_Geo.CartellaOK_Geo & "\tempdocfa\aggiornamenti.txt"
-        If Dir(PercoroLista) = "" Then MsgBox("Il file " & PercoroLista & vbCrLf & vbCrLf & " NON è stato trovato!") : Exit Sub
+        If Dir(PercorsoLista) = "" Then MsgBox("Il file " & PercorsoLista & vbCrLf & vbCrLf & " NON è stato trovato!") : Exit Sub
 
-        Lista = My.Computer.FileSystem.ReadAllText(PercoroLista)
+        Lista = My.Computer.FileSystem.ReadAllText(PercorsoLista)
 
         ' Piece 0 is the text before the first marker.
         par = Split(Lista, "<li>in data")
@@ -92,14 +87,12 @@ Module Module1
         Lista = Replace(Lista, vbTab, "")
 
         ' ASCII encoding turns every non-ASCII character into "?".
-        My.Computer.FileSystem.WriteAllText(OK_Geo.CartellaOK_Geo & "\tempdocfa\aggiornamenti.txt", Lista, False, System.Text.Encoding.ASCII)
-
-        PercoroLista = OK_Geo.CartellaOK_Geo & "\tempdocfa\aggiornamenti.txt"
+        My.Computer.FileSystem.WriteAllText(PercorsoLista, Lista, False, System.Text.Encoding.ASCII)
 
         Dim Sistema As String
         Sistema = Environment.GetFolderPath(Environment.SpecialFolder.System)
 
-        Dim ProcP As Process = Process.Start(Sistema & "\NOTEPAD.EXE", PercoroLista)
+        Process.Start(Sistema & "\NOTEPAD.EXE", PercorsoLista)
 
     End Sub
 

@@ -73,9 +73,7 @@ Module Module2
         CartellaDocfa = "C:\Docfa4"
 
         If File.Exists(OK_Geo.CartellaOK_Geo & "\OK_GeoPlan.TXT") = True Then
-            Dim CartellaTXT As String
-            CartellaTXT = My.Computer.FileSystem.ReadAllText(OK_Geo.CartellaOK_Geo & "\OK_GeoPlan.TXT")
-            CartellaDocfa = CartellaTXT
+            CartellaDocfa = My.Computer.FileSystem.ReadAllText(OK_Geo.CartellaOK_Geo & "\OK_GeoPlan.TXT")
         End If
 
         If Dir(CartellaDocfa & "\NCUSTO.DAT") = "" Then
