@@ -17,18 +17,18 @@ Partial Module Pregeo
         ' Settings are reloaded first so the backup folder and the name prefix match the saved
         ' configuration.
         CaricaConfigurazioneBackGeo()
-        Dim dir2 As Object
+        Dim PartiData As Object
         Dim PercorsoArch2 As String
         ' salva arch2.db ini e taf.db
         Dim nomefile As String
         ' DateString gives month-day-year, so the parts are reordered to year-month-day, giving a
         ' name like yyyy-MM-dd_HH-mm-ss followed by the prefix text and "_ARCH2.DB".
         nomefile = DateString
-        dir2 = Split(nomefile, "-")
+        PartiData = Split(nomefile, "-")
         Dim Anno, Mese, Giorno As String
-        Anno = dir2(2)
-        Mese = dir2(0)
-        Giorno = dir2(1)
+        Anno = PartiData(2)
+        Mese = PartiData(0)
+        Giorno = PartiData(1)
         nomefile = Anno & "-" & Mese & "-" & Giorno & "_" & Replace(TimeString, ":", "-") & PregeoTestoDaPreporre & "_ARCH2.DB"
         PercorsoArch2 = PregeoPercorsoArch2
         If My.Computer.FileSystem.DirectoryExists(PercorsoArch2) = False Then
@@ -79,19 +79,19 @@ Partial Module Pregeo
     Sub GeneraStralcio()
         Dim dat1 As String, k As Integer
         Dim dat, dat2 As Object
-        Dim Intestazione, ScNcT, SciccyClass, ParticelleNelloStralcio, TempStralc1, TempStralc2 As String
+        Dim Intestazione, Righe7, Righe8, ParticelleNelloStralcio, TempStralc1, TempStralc2 As String
         Intestazione = ""
-        ScNcT = ""
-        SciccyClass = ""
+        Righe7 = ""
+        Righe8 = ""
         dat = Split(LibrettoSplit.Estratto, vbCrLf)
         Dim InvocazWin As String
         InvocazWin = dat(0) & vbCrLf & dat(1) & vbCrLf
         For j As Integer = 2 To UBound(dat) ' salta invocazioni,convenz,opendata
             Select Case Val(dat(j))
                 Case 8
-                    SciccyClass = SciccyClass & dat(j) & vbCrLf
+                    Righe8 = Righe8 & dat(j) & vbCrLf
                 Case 7
-                    ScNcT = ScNcT & dat(j) & vbCrLf
+                    Righe7 = Righe7 & dat(j) & vbCrLf
                 Case Else
                     Intestazione = Intestazione & dat(j) & vbCrLf
             End Select
@@ -107,7 +107,7 @@ Partial Module Pregeo
             ParticelleNelloStralcio = ParticelleNelloStralcio & dat2(k) & "|" & dat2(k) & "|" & dat2(k) & "+|" & dat2(k) & "+|"
         Next k
         TempStralc1 = ""
-        dat = Split(ScNcT, vbCrLf)
+        dat = Split(Righe7, vbCrLf)
         TempStralc2 = dat(0)
         ' Lines starting "7|0|" are joined to the record before them with "--", so a record and
         ' its continuation lines are kept or dropped together.
@@ -141,9 +141,9 @@ Partial Module Pregeo
             End If
         Next j
 
-        ScNcT = Replace(TempStralc1, "--", vbCrLf)
-        dat = Split(SciccyClass, vbCrLf)
-        SciccyClass = ""
+        Righe7 = Replace(TempStralc1, "--", vbCrLf)
+        dat = Split(Righe8, vbCrLf)
+        Righe8 = ""
 
         For j As Integer = 0 To UBound(dat) - 1
             ' A type 8 line is kept only if its second field appears as "|x|" in the filtered type
@@ -151,17 +151,17 @@ Partial Module Pregeo
             If InStr(dat(j), "L|") <= 0 And InStr(dat(j), "T|") <= 0 And InStr(dat(j), "S|") <= 0 And Left(dat(j), 4) <> "8|PF" Then
                 dat2 = Split(dat(j), "|")
                 dat1 = "|" & dat2(1) & "|"
-                If InStr(ScNcT, dat1) > 0 Then
-                    SciccyClass = SciccyClass & dat(j) & vbCrLf
+                If InStr(Righe7, dat1) > 0 Then
+                    Righe8 = Righe8 & dat(j) & vbCrLf
                 End If
             Else
-                SciccyClass = SciccyClass & dat(j) & vbCrLf
+                Righe8 = Righe8 & dat(j) & vbCrLf
             End If
         Next j
 
         ' The output order is the two header lines, then the type 8 lines, then the type 7 lines,
         ' then all other lines.
-        EstrattoDiMappaSMP = InvocazWin & SciccyClass & ScNcT & Intestazione
+        EstrattoDiMappaSMP = InvocazWin & Righe8 & Righe7 & Intestazione
         My.Computer.FileSystem.WriteAllText(CartellaOK_Geo & "\TEMP\Generastralcio.TXT", EstrattoDiMappaSMP, False, System.Text.Encoding.ASCII)
 
     End Sub
@@ -172,12 +172,10 @@ Partial Module Pregeo
         TempMappa0 = TempTaf
         TempMappa = Trim(Mid(TempMappa0, 1, 5))
         NumTaf = Trim(Mid(TempMappa0, 7, 4))
-        Dim TempDeco As String
         If Val(NumTaf) > 999 Then
             ' A value of four digits is cut to three characters. For example, "1023" becomes
             ' Chr(10+55) & "23", which is "A23".
-            TempDeco = Chr(Val(Left(NumTaf, 2) + 55)) & Mid(NumTaf, 3, 2)
-            NumTaf = TempDeco
+            NumTaf = Chr(Val(Left(NumTaf, 2) + 55)) & Mid(NumTaf, 3, 2)
         Else
             NumTaf = Format(Val(NumTaf), "000")
         End If
@@ -195,7 +193,6 @@ Partial Module Pregeo
         UfeSezTaf = Trim(Mid(TempMappa0, 244, 6))
         Dim R_N As String
         R_N = Trim(Mid(TempMappa0, 237, 2))
-        Dim TempDeco1 As String
         Dim SezSezTaf As String
         SuffissoSez = Trim(Mid(TempMappa0, 136, 1))
         If SuffissoSez = "" Then SuffissoSez = "0"
@@ -205,8 +202,7 @@ Partial Module Pregeo
         If SezSezTaf = "9999" Then
             SezSezTaf = "9990"
         Else
-            TempDeco1 = Format(Val(SezSezTaf), "000")
-            SezSezTaf = TempDeco1 & SuffissoSez
+            SezSezTaf = Format(Val(SezSezTaf), "000") & SuffissoSez
         End If
         UfeSezSez = Trim(Mid(TempMappa0, 137, 4))
         Perimetri = TempMappa & "," & SezSezTaf & "," & UfeSezSez

@@ -59,7 +59,7 @@ Partial Module Pregeo
 	Public Sub EsplodiLibretto()
 		Dim j As Int64
 		Dim Misc, MiscB As Object
-		Dim l, e, f As String
+		Dim l, e As String
 		With LibrettoSplit
 			.RigaZero = ""
 			.RigaNove = ""
@@ -206,7 +206,7 @@ Partial Module Pregeo
 			' The file is read in fixed records of 252 characters, and only the first 251 of each
 			' are kept.
 			For j = 1 To k Step 252
-				FILETAF.Add(Mid$(FileIn, CInt(j), 251))
+				FILETAF.Add(Mid$(FileIn, j, 251))
 			Next
 
 			For k = 0 To FILETAF.Count - 1
@@ -224,14 +224,14 @@ Partial Module Pregeo
 
 	End Sub
 	Public Sub ArchiviaTecnico()
-		Dim RiGAAA As String = ""
+		Dim RigaTecnico As String = ""
 		Dim Misc As Object
 		Dim k As Int64
 		Dim Trovato As Boolean = False
 		Misc = ""
 
 		With LibrettoSplit
-			RiGAAA = .Tecnico & "|" & .TecnicoQualifica & "|" & .TecnicoProvincia & "|" & .TecnicoCodiceFiscale & "|" & .TecnicoNumeroIscrizione & "|" & .TecnicoSiglaProvincia & "|" & .TecnicoEmail & "|" & .TecnicoTelefono & "|"
+			RigaTecnico = .Tecnico & "|" & .TecnicoQualifica & "|" & .TecnicoProvincia & "|" & .TecnicoCodiceFiscale & "|" & .TecnicoNumeroIscrizione & "|" & .TecnicoSiglaProvincia & "|" & .TecnicoEmail & "|" & .TecnicoTelefono & "|"
 
 			If Dir$(CartellaOK_GeoRISORSE & "\TECNICI.txt") <> "" Then
 				ArchivioTecnici = My.Computer.FileSystem.ReadAllText(CartellaOK_GeoRISORSE & "\TECNICI.txt")
@@ -242,14 +242,14 @@ Partial Module Pregeo
 				For k = 0 To UBound(Misc) - 1
 					' A line is replaced when it starts with "name|".
 					If InStr(Misc(k), .Tecnico & "|") = 1 Then
-						Misc(k) = RiGAAA
+						Misc(k) = RigaTecnico
 						ArchivioTecnici = Join(Misc, vbCrLf)
 						Trovato = True
 					End If
 				Next
-				If Not Trovato Then ArchivioTecnici = ArchivioTecnici & RiGAAA & vbCrLf
+				If Not Trovato Then ArchivioTecnici = ArchivioTecnici & RigaTecnico & vbCrLf
 			Else
-				ArchivioTecnici = RiGAAA & vbCrLf
+				ArchivioTecnici = RigaTecnico & vbCrLf
 			End If
 
 		End With

@@ -1,6 +1,3 @@
-Imports OK_GeoPlanimetrie.Pregeo
-
-
 Partial Module Pregeo
     Public PDF_CodiceFiscale As String
     Public PDF_TempLibretto As String
@@ -41,9 +38,7 @@ Partial Module Pregeo
                     Array(0) = Replace(Array(0), "2001]|", "")
                     PDF_Proposta = PDF_Proposta & Join(Array, vbCrLf) & vbCrLf
                 Case 3000
-                    Dim Array3 As String
-                    Array3 = Replace(ElencoTag(I), "3000]|", "")
-                    Array = Split(Array3, "|")
+                    Array = Split(Replace(ElencoTag(I), "3000]|", ""), "|")
                     PDF_CodiceFiscale = Array(0)
                     ' Tag 3000 needs at least three "|" fields, or this index fails.
                     PDF_CodiceEstratto = Array(2)
@@ -62,9 +57,7 @@ Partial Module Pregeo
                     PDF_Possessori = Replace(PDF_Possessori, "\", "")
 
                 Case 5000
-                    Dim Array5 As String
-                    Array5 = Replace(ElencoTag(I), "5000]|", "")
-                    Array = Split(Array5, "|")
+                    Array = Split(Replace(ElencoTag(I), "5000]|", ""), "|")
                     ' Tag 5000 appends to what 3000 set, so 3000 must come first.
                     PDF_Varie = PDF_Varie & Join(Array, vbCrLf)
             End Select
@@ -109,22 +102,22 @@ Partial Module Pregeo
             Dim x, x1
             Dim NomeLibretto, TestoFile As String
 
-            Dim miaFinestra As Process = Nothing
-            Dim miaStartInfo As New ProcessStartInfo
+            Dim RUN_IOPRE As Process = Nothing
+            Dim StartInfo As New ProcessStartInfo
 
-            miaStartInfo.FileName = Application.StartupPath & "\IOPRE.exe"
-            miaStartInfo.Verb = "runas"
+            StartInfo.FileName = Application.StartupPath & "\IOPRE.exe"
+            StartInfo.Verb = "runas"
 
-            miaStartInfo.Arguments = "ELENCO_LIBRETTI"
+            StartInfo.Arguments = "ELENCO_LIBRETTI"
 
 
-            miaStartInfo.WindowStyle = ProcessWindowStyle.Normal
-            miaStartInfo.UseShellExecute = True
+            StartInfo.WindowStyle = ProcessWindowStyle.Normal
+            StartInfo.UseShellExecute = True
 
-            miaFinestra = Process.Start(miaStartInfo)
+            RUN_IOPRE = Process.Start(StartInfo)
             ' The list file must be complete before it is read below.
-            miaFinestra.WaitForExit()
-            miaFinestra.Dispose()
+            RUN_IOPRE.WaitForExit()
+            RUN_IOPRE.Dispose()
 
 
             TestoFile = My.Computer.FileSystem.ReadAllText(CartellaOK_Geo & "\TEMP\ELENCO_LIBRETTI.TXT")
@@ -149,19 +142,19 @@ Partial Module Pregeo
             My.Computer.FileSystem.WriteAllText(CartellaOK_Geo & "\TEMP\ASSOCIA_INTESTATI.TXT", TestoFile, False, System.Text.Encoding.ASCII)
 
 
-            miaStartInfo = New ProcessStartInfo
-            miaStartInfo.FileName = Application.StartupPath & "\IOPRE.exe"
-            miaStartInfo.Verb = "runas"
+            StartInfo = New ProcessStartInfo
+            StartInfo.FileName = Application.StartupPath & "\IOPRE.exe"
+            StartInfo.Verb = "runas"
 
-            miaStartInfo.Arguments = "ASSOCIA_POSSESSORI"
+            StartInfo.Arguments = "ASSOCIA_POSSESSORI"
 
 
-            miaStartInfo.WindowStyle = ProcessWindowStyle.Normal
-            miaStartInfo.UseShellExecute = True
+            StartInfo.WindowStyle = ProcessWindowStyle.Normal
+            StartInfo.UseShellExecute = True
 
-            miaFinestra = Process.Start(miaStartInfo)
-            miaFinestra.WaitForExit()
-            miaFinestra.Dispose()
+            RUN_IOPRE = Process.Start(StartInfo)
+            RUN_IOPRE.WaitForExit()
+            RUN_IOPRE.Dispose()
 
 
         End If
